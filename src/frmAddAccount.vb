@@ -12,22 +12,22 @@ Public Class frmAddAccount
         Dim info As String = userName + "|" + password
         Dim encoding As New UTF8Encoding()
         Dim data As Byte() = encoding.GetBytes(info)
-        Dim hashBytes As Byte() = update.ComputeHashValue(data)
+        Dim hashBytes As Byte() = FDNSUpdate.update.ComputeHashValue(data)
         Dim D1 As String = BitConverter.ToString(hashBytes)
         Dim accpHash As String = noDashes(D1)
         Dim downRec As String = "http://freedns.afraid.org/api/?action=getdyndns&sha=" + accpHash
         If My.Computer.FileSystem.DirectoryExists(Application.LocalUserAppDataPath + "\FDNS UPdate") = False Then
             My.Computer.FileSystem.CreateDirectory(Application.LocalUserAppDataPath + "\FDNS Update")
         End If
-        If My.Computer.FileSystem.FileExists(update.urlPath + "urls.txt") Then
-            My.Computer.FileSystem.DeleteFile(update.urlPath + "urls.txt", FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+        If My.Computer.FileSystem.FileExists(FDNSUpdate.update.urlPath + "urls.txt") Then
+            My.Computer.FileSystem.DeleteFile(FDNSUpdate.update.urlPath + "urls.txt", FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
         End If
-        My.Computer.Network.DownloadFile(downRec, update.urlPath + "urls.txt")
-        While Not My.Computer.FileSystem.FileExists(update.urlPath + "urls.txt")
+        My.Computer.Network.DownloadFile(downRec, FDNSUpdate.update.urlPath + "urls.txt")
+        While Not My.Computer.FileSystem.FileExists(FDNSUpdate.update.urlPath + "urls.txt")
             Me.Cursor = Cursors.WaitCursor
         End While
         Me.Cursor = Cursors.Default
-        update.LoadUrlInfo()
+        FDNSUpdate.update.LoadUrlInfo()
         My.Computer.Registry.SetValue(frmMain.rKey, "accAdded", 1)
         If frmMain.btnUpdate.Enabled = False Then
             frmMain.btnUpdate.Enabled = True

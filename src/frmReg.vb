@@ -15,7 +15,7 @@ Public Class frmReg
                 MsgBox("You cannot enter a new temp license to extend this application.", MsgBoxStyle.Critical, "FDNS Update")
                 Exit Sub
             End If
-            update.tempKeyEntered = True
+            FDNSUpdate.update.tempKeyEntered = True
             My.Computer.Registry.SetValue(frmMain.rKey, "tKeyEnt", 1)
             My.Computer.Registry.SetValue(frmMain.appKey, "owner", rUser)
             My.Computer.Registry.SetValue(frmMain.rKey, "rUser", rUser)
@@ -35,7 +35,7 @@ Public Class frmReg
             Me.Close()
         Else
             My.Computer.Registry.SetValue(frmMain.rKey, "tKeyEnt", 0)
-            If Trim(update.getMD5Hash(update.getMD5Hash(rUser))) = tKey Then
+            If Trim(FDNSUpdate.update.getMD5Hash(FDNSUpdate.update.getMD5Hash(rUser))) = tKey Then
                 My.Computer.Registry.SetValue(frmMain.appKey, "owner", rUser)
                 My.Computer.Registry.SetValue(frmMain.rKey, "rUser", rUser)
                 Try
@@ -68,7 +68,7 @@ Public Class frmReg
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        If CInt(update.DaysLeft()) <= 0 Then
+        If CInt(FDNSUpdate.update.DaysLeft()) <= 0 Then
             If My.Computer.Registry.GetValue(frmMain.rKey, "iRg", Nothing) = 0 Then
                 End
             Else
@@ -80,7 +80,7 @@ Public Class frmReg
     End Sub
 
     Private Function isTempKey(ByVal text As String, ByVal tKey As String) As Boolean
-        If Trim(update.getMD5Hash(text)) = tKey Then
+        If Trim(FDNSUpdate.update.getMD5Hash(text)) = tKey Then
             Return True
         End If
         Return False
