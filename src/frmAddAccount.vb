@@ -16,11 +16,11 @@ Public Class frmAddAccount
         Dim D1 As String = BitConverter.ToString(hashBytes)
         Dim accpHash As String = noDashes(D1)
         Dim downRec As String = "http://freedns.afraid.org/api/?action=getdyndns&sha=" + accpHash
-        If My.Computer.FileSystem.DirectoryExists(Application.LocalUserAppDataPath + "\FDNS UPdate") = False Then
-            My.Computer.FileSystem.CreateDirectory(Application.LocalUserAppDataPath + "\FDNS Update")
+        If My.Computer.FileSystem.DirectoryExists(FDNSUpdate.update.urlPath) = False Then
+            My.Computer.FileSystem.CreateDirectory(FDNSUpdate.update.urlPath)
         End If
         If My.Computer.FileSystem.FileExists(FDNSUpdate.update.urlPath + "urls.txt") Then
-            My.Computer.FileSystem.DeleteFile(FDNSUpdate.update.urlPath + "urls.txt", FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+            My.Computer.FileSystem.DeleteFile(FDNSUpdate.update.urlPath + "urls.txt")
         End If
         My.Computer.Network.DownloadFile(downRec, FDNSUpdate.update.urlPath + "urls.txt")
         While Not My.Computer.FileSystem.FileExists(FDNSUpdate.update.urlPath + "urls.txt")

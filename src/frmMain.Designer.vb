@@ -32,6 +32,7 @@ Partial Class frmMain
         Me.btnRegister = New System.Windows.Forms.Button
         Me.btnCheckUpdates = New System.Windows.Forms.Button
         Me.lblAbout = New System.Windows.Forms.Label
+        Me.lblIP = New System.Windows.Forms.Label
         Me.SuspendLayout()
         '
         'lstURLs
@@ -105,11 +106,20 @@ Partial Class frmMain
         Me.lblAbout.Size = New System.Drawing.Size(0, 13)
         Me.lblAbout.TabIndex = 5
         '
+        'lblIP
+        '
+        Me.lblIP.AutoSize = True
+        Me.lblIP.Location = New System.Drawing.Point(400, 203)
+        Me.lblIP.Name = "lblIP"
+        Me.lblIP.Size = New System.Drawing.Size(0, 13)
+        Me.lblIP.TabIndex = 6
+        '
         'frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(584, 252)
+        Me.Controls.Add(Me.lblIP)
         Me.Controls.Add(Me.lblAbout)
         Me.Controls.Add(Me.btnCheckUpdates)
         Me.Controls.Add(Me.btnRegister)
@@ -135,4 +145,5 @@ Partial Class frmMain
     Friend WithEvents btnRegister As System.Windows.Forms.Button
     Friend WithEvents btnCheckUpdates As System.Windows.Forms.Button
     Friend WithEvents lblAbout As System.Windows.Forms.Label
+    Friend WithEvents lblIP As System.Windows.Forms.Label
 End Class

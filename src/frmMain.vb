@@ -28,6 +28,12 @@ Public Class frmMain
     End Sub
 
     Public Sub UpdateIP()
+        Dim ip As String = FDNSUpdate.update.currentIPAddress()
+        lblIP.Text = "Current IP: " & ip
+        'Call each domain's update URL and show its answer in the row's Status column
+        For Each row As ListViewItem In lstURLs.Items
+            row.SubItems(1).Text = New System.Net.WebClient().DownloadString(row.SubItems(2).Text).Trim()
+        Next
     End Sub
 
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdate.Click

@@ -25,6 +25,7 @@ Module update
         pageText = ""
 
         pageText = pageStreamReader.ReadToEnd
+        pageStream.Close()
         If (pageText.Contains("</textarea>")) Then
             Dim sIndex As Integer
             Dim eIndex As Integer
@@ -71,7 +72,7 @@ Module update
     Public Sub AddUrls()
 
         Dim item As ListViewItem
-        For Each item In frmMain.lstURLs.Items
+        For Each item In New ArrayList(frmMain.lstURLs.Items)
             item.Remove()
         Next
 
@@ -175,7 +176,7 @@ Module update
         If Not frmMain.lstURLs.Items.Count = 0 Then
             'Remove old urls from the list
             Dim item As ListViewItem
-            For Each item In frmMain.lstURLs.Items
+            For Each item In New ArrayList(frmMain.lstURLs.Items)
                 frmMain.lstURLs.Items.Remove(item)
             Next
         End If
@@ -190,7 +191,7 @@ Module update
             Dim domainCnt As Integer
             Dim currentField As String
 
-            domainCnt = 0
+            domainCount = 0
             While Not MyReader.EndOfData
                 Try
                     currentRow = MyReader.ReadFields()
@@ -223,6 +224,7 @@ Module update
 
         'Change domain count in registry
         My.Computer.Registry.SetValue(frmMain.appKey, "domainCount", domainCount)
+        My.Computer.Registry.SetValue(frmMain.appKey, "url" & domainCount, url & "##" & sepName)
 
         'Add Url to list
         frmMain.urlList.Add(url & "##" & sepName)
@@ -262,6 +264,7 @@ Module update
                 pageText = ""
 
                 pageText = pageStreamReader.ReadToEnd
+                pageStream.Close()
 
                 If (pageText.Contains("</div>")) Then
                     Dim sIndex As Integer
@@ -287,7 +290,8 @@ Module update
                         If msgInt = vbYes Then
 
                             'Download Update
-                            My.Computer.Network.DownloadFile("http://updates.example/demo/setup.exe", urlPath & "setup.exe", "", "", False, 120, True)
+                            My.Computer.FileSystem.CreateDirectory(urlPath)
+                            My.Computer.Network.DownloadFile("http://updates.example/demo/setup.exe", urlPath & "setup.exe", "", "", False, 120000, True)
                             While Not My.Computer.FileSystem.FileExists(urlPath & "setup.exe") = True
                                 Application.DoEvents()
                             End While

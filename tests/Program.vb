@@ -10,7 +10,6 @@ Public MustInherit Class ProgramTest
     Public Sub New()
         Registry.CurrentUser.DeleteSubKeyTree("Software\FDNS Update", False)
         Registry.ClassesRoot.DeleteSubKeyTree("Microsoft.ApplicationHost.UDNS", False)
-        Global.FDNSUpdate.update.domainCount = 0
     End Sub
 
     Friend Function StartMain() As Global.FDNSUpdate.frmMain
@@ -30,6 +29,7 @@ Public MustInherit Class ProgramTest
                                        For Each c As Control In f.Controls
                                            If c.Text.Replace("&", "") = button Then CType(c, Button).PerformClick()
                                        Next
+                                       f.Close()
                                        Exit For
                                    End If
                                Next
@@ -45,4 +45,33 @@ Public MustInherit Class ProgramTest
         Forms.frmAddAccount = Nothing
         Forms.frmMain = Nothing
     End Sub
+End Class
+
+'Tests of the jobs that reach the stand-ins in stubs/ (started by stubs/start, reached through http_proxy)
+Public MustInherit Class StubTest
+    Inherits ProgramTest
+
+    Protected Shared ReadOnly Stubs As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs"))
+
+    'Runs job with key set to value in the stand-ins' settings, then puts the settings back
+    Protected Shared Sub WithSetting(ByVal key As String, ByVal value As String, ByVal job As Action)
+        Dim file As String = IO.Path.Combine(Stubs, "settings.txt")
+        Dim settings As String = IO.File.ReadAllText(file)
+        IO.File.WriteAllText(file, Text.RegularExpressions.Regex.Replace(settings, "(?m)^" & key & " = .*$", key & " = " & value))
+        Try
+            job()
+        Finally
+            IO.File.WriteAllText(file, settings)
+        End Try
+    End Sub
+
+    'Adds the stand-ins' FreeDNS account through the main window's Add Account
+    Friend Function AddAccount() As Global.FDNSUpdate.frmMain
+        Dim main = StartMain()
+        main.btnAddAccount.PerformClick()
+        Forms.frmAddAccount.txtUserName.Text = "alice"
+        Forms.frmAddAccount.txtPwd.Text = "secret"
+        Forms.frmAddAccount.Button1.PerformClick()
+        Return main
+    End Function
 End Class
