@@ -33,6 +33,12 @@ Partial Class frmMain
         Me.btnCheckUpdates = New System.Windows.Forms.Button
         Me.lblAbout = New System.Windows.Forms.Label
         Me.lblIP = New System.Windows.Forms.Label
+        Me.chkMail = New System.Windows.Forms.CheckBox
+        Me.Label1 = New System.Windows.Forms.Label
+        Me.txtGmail = New System.Windows.Forms.TextBox
+        Me.Label2 = New System.Windows.Forms.Label
+        Me.txtGpwd = New System.Windows.Forms.TextBox
+        Me.btnSaveMail = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'lstURLs
@@ -114,11 +120,69 @@ Partial Class frmMain
         Me.lblIP.Size = New System.Drawing.Size(0, 13)
         Me.lblIP.TabIndex = 6
         '
+        'chkMail
+        '
+        Me.chkMail.AutoSize = True
+        Me.chkMail.Location = New System.Drawing.Point(12, 255)
+        Me.chkMail.Name = "chkMail"
+        Me.chkMail.Size = New System.Drawing.Size(230, 17)
+        Me.chkMail.TabIndex = 7
+        Me.chkMail.Text = "E-mail me when my IP address changes"
+        Me.chkMail.UseVisualStyleBackColor = True
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(12, 281)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(36, 13)
+        Me.Label1.TabIndex = 8
+        Me.Label1.Text = "Gmail:"
+        '
+        'txtGmail
+        '
+        Me.txtGmail.Location = New System.Drawing.Point(70, 278)
+        Me.txtGmail.Name = "txtGmail"
+        Me.txtGmail.Size = New System.Drawing.Size(180, 20)
+        Me.txtGmail.TabIndex = 9
+        '
+        'Label2
+        '
+        Me.Label2.AutoSize = True
+        Me.Label2.Location = New System.Drawing.Point(260, 281)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(56, 13)
+        Me.Label2.TabIndex = 10
+        Me.Label2.Text = "Password:"
+        '
+        'txtGpwd
+        '
+        Me.txtGpwd.Location = New System.Drawing.Point(322, 278)
+        Me.txtGpwd.Name = "txtGpwd"
+        Me.txtGpwd.Size = New System.Drawing.Size(150, 20)
+        Me.txtGpwd.TabIndex = 11
+        Me.txtGpwd.UseSystemPasswordChar = True
+        '
+        'btnSaveMail
+        '
+        Me.btnSaveMail.Location = New System.Drawing.Point(497, 276)
+        Me.btnSaveMail.Name = "btnSaveMail"
+        Me.btnSaveMail.Size = New System.Drawing.Size(75, 23)
+        Me.btnSaveMail.TabIndex = 12
+        Me.btnSaveMail.Text = "Save"
+        Me.btnSaveMail.UseVisualStyleBackColor = True
+        '
         'frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(584, 252)
+        Me.ClientSize = New System.Drawing.Size(584, 310)
+        Me.Controls.Add(Me.btnSaveMail)
+        Me.Controls.Add(Me.txtGpwd)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.txtGmail)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.chkMail)
         Me.Controls.Add(Me.lblIP)
         Me.Controls.Add(Me.lblAbout)
         Me.Controls.Add(Me.btnCheckUpdates)
@@ -146,4 +210,10 @@ Partial Class frmMain
     Friend WithEvents btnCheckUpdates As System.Windows.Forms.Button
     Friend WithEvents lblAbout As System.Windows.Forms.Label
     Friend WithEvents lblIP As System.Windows.Forms.Label
+    Friend WithEvents chkMail As System.Windows.Forms.CheckBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txtGmail As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents txtGpwd As System.Windows.Forms.TextBox
+    Friend WithEvents btnSaveMail As System.Windows.Forms.Button
 End Class

@@ -12,6 +12,12 @@ Public Class frmMain
         If CInt(My.Computer.Registry.GetValue(rKey, "accAdded", 0)) = 1 Then
             FDNSUpdate.update.AddUrls()
         End If
+        txtGmail.Text = My.Computer.Registry.GetValue(appKey, "gmail", "")
+        If My.Computer.Registry.GetValue(appKey, "gpwd", Nothing) IsNot Nothing Then
+            txtGpwd.Text = FDNSUpdate.update.psDecrypt(My.Computer.Registry.GetValue(appKey, "gpwd", Nothing))
+        End If
+        chkMail.Checked = (CInt(My.Computer.Registry.GetValue(appKey, "mailOnIPChange", 0)) = 1)
+        FDNSUpdate.update.MailOnIPChange = chkMail.Checked
         SetupAbout()
         If Not FDNSUpdate.update.isRegistered() AndAlso CInt(FDNSUpdate.update.DaysLeft()) <= 0 Then
             Me.Opacity = 0
@@ -34,6 +40,12 @@ Public Class frmMain
         For Each row As ListViewItem In lstURLs.Items
             row.SubItems(1).Text = New System.Net.WebClient().DownloadString(row.SubItems(2).Text).Trim()
         Next
+        'E-mail the user when the address differs from the one the previous update found
+        Dim lastIP As String = My.Computer.Registry.GetValue(appKey, "lastIP", Nothing)
+        If FDNSUpdate.update.MailOnIPChange AndAlso lastIP <> "" AndAlso ip <> lastIP Then
+            FDNSUpdate.update.SendGmail(lastIP, ip)
+        End If
+        My.Computer.Registry.SetValue(appKey, "lastIP", ip)
     End Sub
 
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
@@ -46,6 +58,13 @@ Public Class frmMain
 
     Private Sub btnRegister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRegister.Click
         frmReg.Show()
+    End Sub
+
+    Private Sub btnSaveMail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSaveMail.Click
+        My.Computer.Registry.SetValue(appKey, "gmail", txtGmail.Text)
+        My.Computer.Registry.SetValue(appKey, "gpwd", FDNSUpdate.update.psEncrypt(txtGpwd.Text))
+        My.Computer.Registry.SetValue(appKey, "mailOnIPChange", If(chkMail.Checked, 1, 0))
+        FDNSUpdate.update.MailOnIPChange = chkMail.Checked
     End Sub
 
     Private Sub btnCheckUpdates_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCheckUpdates.Click

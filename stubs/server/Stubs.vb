@@ -2,9 +2,12 @@
 ' the update URLs), www.whatsmyip.net, www.google.com and updates.example (ver.htm and setup.exe).
 ' An HTTP proxy on 127.0.0.1:8080 (the program runs with http_proxy pointing at it) that answers each
 ' "GET http://host/path" by host and path from stubs/settings.txt, read again on each request.
+' Also stands in for smtp.gmail.com:587 (see Mail).
 Imports System.IO
 Imports System.Net
+Imports System.Net.Security
 Imports System.Net.Sockets
+Imports System.Security.Cryptography.X509Certificates
 Imports System.Text
 
 Module Stubs
@@ -16,6 +19,13 @@ Module Stubs
         Folder = args(0)
         Dim listener As New TcpListener(IPAddress.Loopback, 8080)
         listener.Start()
+        Dim smtp As New TcpListener(IPAddress.Loopback, 587)
+        smtp.Start()
+        Call New Threading.Thread(Sub()
+                                      Do
+                                          Mail(smtp.AcceptTcpClient())
+                                      Loop
+                                  End Sub).Start()
         Do
             Dim client As TcpClient = listener.AcceptTcpClient()
             Threading.ThreadPool.QueueUserWorkItem(Sub() Serve(client))
@@ -120,4 +130,59 @@ Module Stubs
         Next
         Return "ERROR: Unable to locate this record"
     End Function
+
+    'SMTP stand-in for smtp.gmail.com:587: STARTTLS with stubs/smtp.pfx, AUTH LOGIN checked against the
+    'gmail setting (address|password), each accepted message appended to stubs/mailbox.txt
+    Sub Mail(ByVal client As TcpClient)
+        Try
+            Using client
+                Dim stream As Stream = client.GetStream()
+                Dim reader As New StreamReader(stream)
+                Dim writer As New StreamWriter(stream) With {.AutoFlush = True, .NewLine = vbCrLf}
+                Dim account As String() = Settings("gmail")(0).Split("|"c)
+                Dim loggedIn As Boolean = False
+                writer.WriteLine("220 smtp.gmail.com ESMTP stand-in")
+                Do
+                    Dim line As String = reader.ReadLine()
+                    Console.WriteLine("smtp: " & line)
+                    Select Case If(line, "QUIT").Split(" "c)(0).ToUpper()
+                        Case "EHLO"
+                            writer.WriteLine("250-smtp.gmail.com" & vbCrLf & If(TypeOf stream Is SslStream, "250 AUTH LOGIN", "250 STARTTLS"))
+                        Case "STARTTLS"
+                            writer.WriteLine("220 2.0.0 Ready to start TLS")
+                            Dim tls As New SslStream(stream)
+                            tls.AuthenticateAsServer(New X509Certificate2(Path.Combine(Folder, "smtp.pfx"), ""))
+                            stream = tls
+                            reader = New StreamReader(tls)
+                            writer = New StreamWriter(tls) With {.AutoFlush = True, .NewLine = vbCrLf}
+                        Case "AUTH"
+                            writer.WriteLine("334 VXNlcm5hbWU6")
+                            Dim user As String = Encoding.UTF8.GetString(Convert.FromBase64String(reader.ReadLine()))
+                            writer.WriteLine("334 UGFzc3dvcmQ6")
+                            loggedIn = user = account(0) AndAlso Encoding.UTF8.GetString(Convert.FromBase64String(reader.ReadLine())) = account(1)
+                            writer.WriteLine(If(loggedIn, "235 2.7.0 Accepted", "535 5.7.8 Username and Password not accepted"))
+                        Case "MAIL"
+                            writer.WriteLine(If(loggedIn, "250 2.1.0 OK", "530 5.7.0 Authentication Required"))
+                        Case "DATA"
+                            writer.WriteLine("354 Go ahead")
+                            Dim message As New StringBuilder("From " & account(0) & " " & Now.ToString("r") & vbLf)
+                            line = reader.ReadLine()
+                            Do Until line = "."
+                                message.Append(If(line.StartsWith("."), line.Substring(1), line) & vbLf)
+                                line = reader.ReadLine()
+                            Loop
+                            File.AppendAllText(Path.Combine(Folder, "mailbox.txt"), message.ToString() & vbLf)
+                            writer.WriteLine("250 2.0.0 OK")
+                        Case "QUIT"
+                            writer.WriteLine("221 2.0.0 closing")
+                            Exit Do
+                        Case Else
+                            writer.WriteLine("250 2.0.0 OK")
+                    End Select
+                Loop
+            End Using
+        Catch ex As Exception
+            Console.WriteLine(ex.Message)
+        End Try
+    End Sub
 End Module
