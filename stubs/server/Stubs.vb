@@ -99,7 +99,7 @@ Module Stubs
                 Dim list As New StringBuilder
                 For Each domain As String In parts(2).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
                     Dim name As String = domain.Split("="c)(0)
-                    list.Append(name & "|" & AddressOf_(domain) & "|http://freedns.afraid.org/dynamic/update.php?" & Sha1Hex(name) & vbLf)
+                    list.Append(name & "|" & DomainAddressNow(domain) & "|http://freedns.afraid.org/dynamic/update.php?" & Sha1Hex(name) & vbLf)
                 Next
                 Return list.ToString()
             End If
@@ -108,7 +108,7 @@ Module Stubs
     End Function
 
     'The domain's address: the last one an update set, else the one in the settings
-    Function AddressOf_(ByVal domain As String) As String
+    Function DomainAddressNow(ByVal domain As String) As String
         SyncLock DomainAddress
             Dim name As String = domain.Split("="c)(0)
             Return If(DomainAddress.ContainsKey(name), DomainAddress(name), domain.Split("="c)(1))
@@ -120,7 +120,7 @@ Module Stubs
             For Each domain As String In account.Split("|"c)(2).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
                 Dim name As String = domain.Split("="c)(0)
                 If Sha1Hex(name) = token Then
-                    If AddressOf_(domain) = address Then Return "ERROR: Address " & address & " has not changed."
+                    If DomainAddressNow(domain) = address Then Return "ERROR: Address " & address & " has not changed."
                     SyncLock DomainAddress
                         DomainAddress(name) = address
                     End SyncLock
