@@ -27,6 +27,16 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub SecondStartIsToldInTheRunningCopyWhichGoesOn()
+        Dim main = StartMain()
+        Dim app As New FDNSUpdate.My.MyApplication
+        Dim secondStart As New ApplicationServices.StartupNextInstanceEventArgs(New ObjectModel.ReadOnlyCollection(Of String)({}), True)
+        Dim raise = app.GetType().GetMethod("OnStartupNextInstance", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Assert.Equal("Only one instance of this program can run at a time.", Answer("OK", Sub() raise.Invoke(app, {secondStart})))
+        Assert.True(main.Visible)
+    End Sub
+
+    <Fact>
     Public Sub WrongRegistrationCodeIsRefusedAndClearsTheFields()
         StartMain().btnRegister.PerformClick()
         Dim reg = Forms.frmReg

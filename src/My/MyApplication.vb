@@ -7,7 +7,6 @@ Namespace My
         ''' </summary>
         Private Sub MyApplication_StartupNextInstance(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupNextInstanceEventArgs) Handles Me.StartupNextInstance
             MsgBox("Only one instance of this program can run at a time.", MsgBoxStyle.OkOnly)
-            End
         End Sub
 
     End Class
