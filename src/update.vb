@@ -103,7 +103,7 @@ Module update
 
     Public Sub UpdateUrls()
         frmMain.urlList.Clear()
-        frmMain.lstURLs.Clear()
+        frmMain.lstURLs.Items.Clear()
         AddUrls()
     End Sub
 

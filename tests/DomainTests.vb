@@ -31,6 +31,10 @@ Public Class DomainTests
         Assert.Equal(Domains, Column(main, 0))
         Assert.Equal({"Not Updated", "Not Updated"}, Column(main, 1))
         Assert.True(main.btnUpdate.Enabled)
+        'Reloading the saved list keeps the list's columns
+        FDNSUpdate.update.UpdateUrls()
+        Assert.Equal(3, main.lstURLs.Columns.Count)
+        Assert.Equal(Domains, Column(main, 0))
     End Sub
 
     <Fact>
