@@ -291,7 +291,7 @@ Module update
 
                             'Download Update
                             My.Computer.FileSystem.CreateDirectory(urlPath)
-                            My.Computer.Network.DownloadFile("http://updates.example/demo/setup.exe", urlPath & "setup.exe", "", "", False, 120000, True)
+                            My.Computer.Network.DownloadFile("https://updates.example/demo/setup.exe", urlPath & "setup.exe", "", "", False, 120000, True)
                             While Not My.Computer.FileSystem.FileExists(urlPath & "setup.exe") = True
                                 Application.DoEvents()
                             End While

@@ -65,9 +65,12 @@ Public Class CheckUpdatesTests
         WithSetting("version", "9 . 9 . 9", Sub() said = Answer("Yes", AddressOf main.btnCheckUpdates.PerformClick))
         Assert.StartsWith("Your Version: 1 . 0 . 0" & vbCrLf & "New Version: 9 . 9 . 9", said)
         For i As Integer = 1 To 100
-            If IO.File.Exists(log) AndAlso IO.File.ReadAllLines(log).Length > runs Then Return
+            If IO.File.Exists(log) AndAlso IO.File.ReadAllLines(log).Length > runs Then Exit For
             Threading.Thread.Sleep(100)
         Next
-        Assert.Fail("the installer stand-in did not run")
+        Assert.True(IO.File.ReadAllLines(log).Length > runs, "the installer stand-in did not run")
+        'The installer came over HTTPS
+        Dim served = IO.File.ReadAllLines(IO.Path.Combine(Stubs, "stubs.log")).Where(Function(line) line.Contains("/demo/setup.exe"))
+        Assert.Equal("https://updates.example/demo/setup.exe 200 OK", served.Last())
     End Sub
 End Class

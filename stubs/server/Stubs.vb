@@ -1,7 +1,8 @@
 ' Stand-in for the outside servers FDNS Update talks to: freedns.afraid.org (the API's getdyndns list and
 ' the update URLs), www.whatsmyip.net, www.google.com and updates.example (ver.htm and setup.exe).
 ' An HTTP proxy on 127.0.0.1:8080 (the program runs with http_proxy pointing at it) that answers each
-' "GET http://host/path" by host and path from stubs/settings.txt, read again on each request.
+' "GET http://host/path" by host and path from stubs/settings.txt, read again on each request, and
+' each HTTPS request that comes through a CONNECT tunnel the same way.
 ' Also stands in for smtp.gmail.com:587 (see Mail).
 Imports System.IO
 Imports System.Net
@@ -50,11 +51,24 @@ Module Stubs
     Sub Serve(ByVal client As TcpClient)
         Try
             Using client
-                Dim stream As NetworkStream = client.GetStream()
+                Dim stream As Stream = client.GetStream()
                 Dim reader As New StreamReader(stream, Encoding.ASCII)
-                Dim url As New Uri(reader.ReadLine().Split(" "c)(1))
+                Dim request As String() = reader.ReadLine().Split(" "c)
                 Do While reader.ReadLine() <> ""
                 Loop
+                If request(0) = "CONNECT" Then
+                    'HTTPS: open the tunnel, take TLS as the host with stubs/tls.pfx and read the request inside it
+                    Dim open As Byte() = Encoding.ASCII.GetBytes("HTTP/1.1 200 Connection established" & vbCrLf & vbCrLf)
+                    stream.Write(open, 0, open.Length)
+                    Dim tls As New SslStream(stream)
+                    tls.AuthenticateAsServer(New X509Certificate2(Path.Combine(Folder, "tls.pfx"), ""))
+                    stream = tls
+                    reader = New StreamReader(tls, Encoding.ASCII)
+                    request = {"GET", "https://" & request(1).Split(":"c)(0) & reader.ReadLine().Split(" "c)(1)}
+                    Do While reader.ReadLine() <> ""
+                    Loop
+                End If
+                Dim url As New Uri(request(1))
                 Dim body As Byte() = Answer(url)
                 Dim status As String = If(body Is Nothing, "404 Not Found", "200 OK")
                 If body Is Nothing Then body = Encoding.ASCII.GetBytes("Not Found")
@@ -131,7 +145,7 @@ Module Stubs
         Return "ERROR: Unable to locate this record"
     End Function
 
-    'SMTP stand-in for smtp.gmail.com:587: STARTTLS with stubs/smtp.pfx, AUTH LOGIN checked against the
+    'SMTP stand-in for smtp.gmail.com:587: STARTTLS with stubs/tls.pfx, AUTH LOGIN checked against the
     'gmail setting (address|password), each accepted message appended to stubs/mailbox.txt
     Sub Mail(ByVal client As TcpClient)
         Try
@@ -151,7 +165,7 @@ Module Stubs
                         Case "STARTTLS"
                             writer.WriteLine("220 2.0.0 Ready to start TLS")
                             Dim tls As New SslStream(stream)
-                            tls.AuthenticateAsServer(New X509Certificate2(Path.Combine(Folder, "smtp.pfx"), ""))
+                            tls.AuthenticateAsServer(New X509Certificate2(Path.Combine(Folder, "tls.pfx"), ""))
                             stream = tls
                             reader = New StreamReader(tls)
                             writer = New StreamWriter(tls) With {.AutoFlush = True, .NewLine = vbCrLf}
