@@ -202,6 +202,8 @@ Module update
 
                 Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
                     MsgBox("Line " & ex.Message & "is not valid and will be skipped.")
+                Catch ex As ArgumentException
+                    MsgBox("Line " & Join(currentRow) & " is not valid and will be skipped.")
                 End Try
             End While
         End Using

@@ -38,6 +38,14 @@ Public Class DomainTests
     End Sub
 
     <Fact>
+    Public Sub WrongPasswordReportsTheServersAnswerAndGoesOn()
+        Dim said As String = Nothing
+        WithSetting("account", "alice|other|alice.mooo.com=198.51.100.1", Sub() said = Answer("OK", AddressOf AddAccount))
+        Assert.Equal("Line ERROR: Could not authenticate. is not valid and will be skipped.", said)
+        Assert.Empty(Forms.frmMain.lstURLs.Items)
+    End Sub
+
+    <Fact>
     Public Sub UpdateAfterTheAddressChangesUpdatesEveryDomain()
         Dim main = AddAccount()
         Dim ip As String = "203.0.113." & New Random().Next(100, 250)
