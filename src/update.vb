@@ -59,9 +59,9 @@ Module update
             pageText = ""
 
             pageText = pageStreamReader.ReadLine
+            pageStream.Close()
 
             If Not pageText.Length = 0 Then
-                pageStream.Close()
                 Return True
             End If
         Catch
