@@ -2,11 +2,11 @@ Imports System.Text
 
 Public Class frmAddAccount
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Dim userName As String = txtUserName.Text
         Dim password As String = txtPwd.Text
         Dim info As String = userName + "|" + password
@@ -44,7 +44,7 @@ Public Class frmAddAccount
 
     Private Sub txtPwd_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtPwd.KeyUp
         If e.KeyCode = Keys.Enter Then
-            Button1_Click(Me, New EventArgs)
+            btnOK_Click(Me, New EventArgs)
         End If
     End Sub
 

@@ -71,7 +71,7 @@ Public MustInherit Class StubTest
         main.btnAddAccount.PerformClick()
         Forms.frmAddAccount.txtUserName.Text = "alice"
         Forms.frmAddAccount.txtPwd.Text = "secret"
-        Forms.frmAddAccount.Button1.PerformClick()
+        Forms.frmAddAccount.btnOK.PerformClick()
         Return main
     End Function
 End Class
