@@ -13,8 +13,7 @@ Public Class frmAddAccount
         Dim encoding As New UTF8Encoding()
         Dim data As Byte() = encoding.GetBytes(info)
         Dim hashBytes As Byte() = FDNSUpdate.update.ComputeHashValue(data)
-        Dim D1 As String = BitConverter.ToString(hashBytes)
-        Dim accpHash As String = noDashes(D1)
+        Dim accpHash As String = noDashes(BitConverter.ToString(hashBytes))
         Dim downRec As String = "http://freedns.afraid.org/api/?action=getdyndns&sha=" + accpHash
         If My.Computer.FileSystem.DirectoryExists(FDNSUpdate.update.urlPath) = False Then
             My.Computer.FileSystem.CreateDirectory(FDNSUpdate.update.urlPath)
