@@ -84,15 +84,15 @@ Module update
             If Not line = "" Then
                 frmMain.urlList.Add(line)
                 Dim lvi As New ListViewItem
-                Dim lvisT1 As New ListViewItem.ListViewSubItem
-                Dim lvisT2 As New ListViewItem.ListViewSubItem
+                Dim statusItem As New ListViewItem.ListViewSubItem
+                Dim urlItem As New ListViewItem.ListViewSubItem
 
                 lvi.Text = Mid(line, line.LastIndexOf("##") + 3)
-                lvisT1.Text = "Not Updated"
-                lvisT2.Text = Mid(line, 1, line.LastIndexOf("##"))
+                statusItem.Text = "Not Updated"
+                urlItem.Text = Mid(line, 1, line.LastIndexOf("##"))
 
-                lvi.SubItems.Add(lvisT1)
-                lvi.SubItems.Add(lvisT2)
+                lvi.SubItems.Add(statusItem)
+                lvi.SubItems.Add(urlItem)
                 frmMain.lstURLs.Items.Add(lvi)
             End If
         Next
@@ -220,32 +220,32 @@ Module update
         domainCount += 1
 
         Dim iLastRg As String
-        Dim sepName As String = Mid(domainPart, 1, domainPart.IndexOf("|"))
-        Dim usr As String = Mid(domainPart, domainPart.IndexOf("|") + 2, domainPart.LastIndexOf("|") - (sepName.Length + 1))
+        Dim domainName As String = Mid(domainPart, 1, domainPart.IndexOf("|"))
+        Dim address As String = Mid(domainPart, domainPart.IndexOf("|") + 2, domainPart.LastIndexOf("|") - (domainName.Length + 1))
         Dim url As String = Mid(domainPart, domainPart.LastIndexOf("|") + 2)
 
         'Change domain count in registry
         My.Computer.Registry.SetValue(frmMain.appKey, "domainCount", domainCount)
-        My.Computer.Registry.SetValue(frmMain.appKey, "url" & domainCount, url & "##" & sepName)
+        My.Computer.Registry.SetValue(frmMain.appKey, "url" & domainCount, url & "##" & domainName)
 
         'Add Url to list
-        frmMain.urlList.Add(url & "##" & sepName)
+        frmMain.urlList.Add(url & "##" & domainName)
 
         'Add new Row to table
         Dim lvi As New ListViewItem
-        Dim lvisT1 As New ListViewItem.ListViewSubItem
-        Dim lvisT2 As New ListViewItem.ListViewSubItem
+        Dim statusItem As New ListViewItem.ListViewSubItem
+        Dim urlItem As New ListViewItem.ListViewSubItem
 
-        lvi.Text = sepName
+        lvi.Text = domainName
 
         iLastRg = ""
         iLastRg = Date.Now.ToShortTimeString
 
         iLastRg = My.Computer.Registry.GetValue(frmMain.appKey, "iRg", Nothing)
-        lvisT2.Text = url
+        urlItem.Text = url
 
-        lvi.SubItems.Add(lvisT1)
-        lvi.SubItems.Add(lvisT2)
+        lvi.SubItems.Add(statusItem)
+        lvi.SubItems.Add(urlItem)
         frmMain.lstURLs.Items.Add(lvi)
 
     End Sub
