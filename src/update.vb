@@ -35,11 +35,7 @@ Module update
             eIndex = pageText.IndexOf("</textarea>") + 1
             length = eIndex - sIndex
 
-            Dim s As String
-            s = String.Empty
-            s = Mid(pageText, sIndex, length)
-
-            ipAddress = s
+            ipAddress = Mid(pageText, sIndex, length)
         End If
         Return ipAddress
     End Function
@@ -79,7 +75,6 @@ Module update
         Dim cnt As Integer
         Dim line As String
         For cnt = 1 To domainCount
-            line = Nothing
             line = My.Computer.Registry.GetValue(frmMain.appKey, "url" & cnt, Nothing)
             If Not line = "" Then
                 frmMain.urlList.Add(line)
@@ -188,7 +183,6 @@ Module update
             Dim currentRow As String()
             'Loop through all fields in the file. 
             'If any lines are corrupt, report an error and continue parsing. 
-            Dim domainCnt As Integer
             Dim currentField As String
 
             domainCount = 0
@@ -278,7 +272,6 @@ Module update
                     length = eIndex - sIndex
 
                     Dim s As String
-                    s = String.Empty
                     s = Mid(pageText, sIndex, length)
 
                     Dim vL As String
@@ -308,7 +301,7 @@ Module update
                 MsgBox("Please connect to the internet and try again.", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "FDNS Update")
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -413,9 +406,6 @@ Module update
         SMTPMail.Port = 587
         SMTPMail.Host = "smtp.gmail.com"
         SMTPMail.EnableSsl = True
-
-
-        MailMessage = New System.Net.Mail.MailMessage
 
         Dim aMailAdds() As String
 
