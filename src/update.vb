@@ -271,18 +271,18 @@ Module update
                     eIndex = pageText.IndexOf("</div>") + 1
                     length = eIndex - sIndex
 
-                    Dim s As String
-                    s = Mid(pageText, sIndex, length)
+                    Dim newVersion As String
+                    newVersion = Mid(pageText, sIndex, length)
 
-                    Dim vL As String
-                    vL = My.Application.Info.Version.Major.ToString & " . " & My.Application.Info.Version.Minor.ToString & " . " & My.Application.Info.Version.MinorRevision.ToString
-                    If Not vL = s Then
+                    Dim yourVersion As String
+                    yourVersion = My.Application.Info.Version.Major.ToString & " . " & My.Application.Info.Version.Minor.ToString & " . " & My.Application.Info.Version.MinorRevision.ToString
+                    If Not yourVersion = newVersion Then
 
-                        Dim msgInt As String
-                        msgInt = MsgBox("Your Version: " & vL & vbCrLf & "New Version: " & s & vbCrLf & "A newer version of FDNS Update has been found." & vbCrLf & _
+                        Dim answer As MsgBoxResult
+                        answer = MsgBox("Your Version: " & yourVersion & vbCrLf & "New Version: " & newVersion & vbCrLf & "A newer version of FDNS Update has been found." & vbCrLf & _
                                          "Do you want to upgrade?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "FDNS Update")
 
-                        If msgInt = vbYes Then
+                        If answer = vbYes Then
 
                             'Download Update
                             My.Computer.FileSystem.CreateDirectory(urlPath)
@@ -394,7 +394,7 @@ Module update
 #End Region
 
 
-    Public Sub SendGmail(ByVal ip1 As String, ByVal ip2 As String)
+    Public Sub SendGmail(ByVal oldIP As String, ByVal newIP As String)
 
         Dim MailMessage As New System.Net.Mail.MailMessage
         Dim SMTPMail As New System.Net.Mail.SmtpClient
@@ -419,7 +419,7 @@ Module update
             Next
 
             MailMessage.Subject = "FDNS Update - IP Address Changed"
-            MailMessage.Body = vbCrLf & "Your IP address has changed." & vbCrLf & vbCrLf & "Old IP: " & ip1 & vbCrLf & "New IP: " & ip2
+            MailMessage.Body = vbCrLf & "Your IP address has changed." & vbCrLf & vbCrLf & "Old IP: " & oldIP & vbCrLf & "New IP: " & newIP
             MailMessage.DeliveryNotificationOptions = Net.Mail.DeliveryNotificationOptions.OnFailure
 
             SMTPMail.Send(MailMessage)
