@@ -73,7 +73,7 @@ Module Stubs
                 Dim status As String = If(body Is Nothing, "404 Not Found", "200 OK")
                 If body Is Nothing Then body = Encoding.ASCII.GetBytes("Not Found")
                 Console.WriteLine(url.ToString() & " " & status)
-                Dim head As Byte() = Encoding.ASCII.GetBytes("HTTP/1.1 " & status & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
+                Dim head As Byte() = Encoding.ASCII.GetBytes("HTTP/1.1 " & status & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & "Proxy-Connection: close" & vbCrLf & vbCrLf)
                 stream.Write(head, 0, head.Length)
                 stream.Write(body, 0, body.Length)
             End Using
